@@ -182,7 +182,7 @@ Public Class frmMainUpdate
         Dim rList As New List(Of eclickfilesRecord)
         Dim dt As DataTable
         Dim sql As String = String.Format(" SELECT * FROM {0} 
-             WHERE ef_version > 'V00000000' ", setR.efTbl)
+             WHERE ef_version > 'V00000000' ", setR.FileTable)
         dt = My_SELECT(MainConnection, sql, setR.DbDir)
 
         If dt.Rows.Count <> 0 Then
@@ -204,7 +204,7 @@ Public Class frmMainUpdate
                WHERE ef_version > 'V00000000' 
                AND ef_filename = '{1}'
                AND ef_path = '{2}'
-               AND ef_version = '{3}' ", setR.efTbl, MySqlHelper.EscapeString(eRec.FileName), MySqlHelper.EscapeString(eRec.Path), MySqlHelper.EscapeString(eRec.Version))
+               AND ef_version = '{3}' ", setR.FileTable, MySqlHelper.EscapeString(eRec.FileName), MySqlHelper.EscapeString(eRec.Path), MySqlHelper.EscapeString(eRec.Version))
 
                 If My_SELECT(ServerConnection, s_sql, "cpm").Rows.Count = 0 Then
                     rList.Add(eRec)
@@ -435,7 +435,7 @@ Public Class frmMainUpdate
         Application.DoEvents()
 
         Dim rtVal = 0
-        Dim sql As String = " SELECT ef_filename, ef_path, ef_version, ef_fileversion, ef_lastwritetime, ef_byte FROM " & setR.efTbl
+        Dim sql As String = " SELECT ef_filename, ef_path, ef_version, ef_fileversion, ef_lastwritetime, ef_byte FROM " & setR.FileTable
         sql &= " WHERE ef_version > 'V00000000' "
         Dim dt As DataTable = My_SELECT(MainConnection, sql, setR.DbDir)
         Dim eList As List(Of eclickfilesRecord)

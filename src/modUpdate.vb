@@ -266,7 +266,7 @@ Exithpp:
     End Function
 
     Private Function ClickConnection() As Boolean
-        If Not myConnection(ServerConnection, "203.0.113.10", "3108", "root", "<VENDOR_DB_PASSWORD>") Then
+        If Not myConnection(ServerConnection, My.MySettings.Default.ClickServer, "3108", "root", "<VENDOR_DB_PASSWORD>") Then
             ConClose(MainConnection)
             ConClose(ServerConnection)
             If setR.Arg = "A" Then
@@ -809,7 +809,7 @@ Exithpp:
                     , vl_convfile = ?
                     , vl_subject = '{4}'
                     , vl_note = '{5}'",
-                              setR.VersionTable, SqlEscape(vl_gubun), SqlEscape(vl_version), SqlEscape(vl_conversion), SqlEscape(vl_subject), SqlStr(vl_note, 0))
+                              setR.VersionTable, SqlEscape(vl_gubun), SqlEscape(vl_version), SqlEscape(vl_conversion), SqlEscape(vl_subject), SqlEscape(vl_note))
 
                     byteToBlobField(MainConnection, sSql, vl_convfile, setR.DbDir)
                 End If

@@ -23,5 +23,14 @@ Namespace My
                 Me("ConvDate") = value
             End Set
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("203.0.113.10")>  _
+        Public ReadOnly Property ClickServer() As String
+            Get
+                Return CType(Me("ClickServer"),String)
+            End Get
+        End Property
     End Class
 End Namespace
