@@ -171,7 +171,7 @@ AND cs_code = '{2}' ", D_Today, D_Today, SqlEscape(YoyangNo))
             AlterTable()
         End If
 
-        If CPMTestUpChk() Then
+        If setR.Arg <> "HospFile" AndAlso CPMTestUpChk() Then
             setR.TestUpdate = True
             setR.FileTable = "eclickfiles_hptest"
             setR.VersionTable = "versionlist_hptest"

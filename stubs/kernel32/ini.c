@@ -66,7 +66,7 @@ static int find(const char *s, const char *section, const char *key, int *sec_en
                 int k = a, ke = (int)(eq - s); trim(s, &k, &ke);
                 if (same(s, k, ke, key)) {
                     *line = p; *line_end = e < n ? e + 1 : e;
-                    *val = ke + 1; *val_end = b; trim(s, val, val_end);
+                    *val = (int)(eq - s) + 1; *val_end = b; trim(s, val, val_end);
                     return 1;
                 }
             }
