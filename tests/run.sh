@@ -12,6 +12,7 @@ cp stubs/pelnodexVersionConversion/bin/Debug/pelnodexVersionConversion.dll "$web
 mono stubs/HttpStub/bin/Debug/HttpStub.exe 8088 "$web" > "$web/log" 2>&1 &
 trap 'kill %1 2> /dev/null' EXIT
 if [ -z "${DISPLAY:-}" ]; then
+  pgrep -f "Xvfb :77" > /dev/null || rm -f /tmp/.X77-lock /tmp/.X11-unix/X77
   Xvfb :77 -screen 0 1024x768x24 > /dev/null 2>&1 &
   export DISPLAY=:77
   sleep 1

@@ -29,6 +29,7 @@ file_row eclickfiles pelnodexDataConversion.exe '' V00021500 "$bin/pelnodexMain.
 file_row eclickfiles pelnodexInstall.exe '' V00021500 "$bin/pelnodexMain.exe"
 file_row eclickfiles notice.txt '' V00021600 "$here/files/notice.txt"
 file_row eclickfiles_hptest hptest.txt '' V00030001 "$here/files/hptest.txt"
+file_row eclickfiles_hptest pelnodexMain.exe '' V00030001 "$bin/pelnodexMain.exe"
 file_row eclickfiles_test pelnodexMain.exe '' V00030002 "$bin/pelnodexMain.exe"
 file_row eclickfiles_test test.txt '' V00030002 "$here/files/test.txt"
 cat <<'SQL'

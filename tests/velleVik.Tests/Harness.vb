@@ -46,7 +46,7 @@ Module Harness
         Dim dir = Path.Combine(Path.GetTempPath(), "vvt", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         For Each f In Directory.GetFiles(Bin)
-            If Not f.EndsWith(".ini") Then File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+            If Not Path.GetFileName(f).StartsWith("pelnodex") AndAlso Not f.EndsWith(".ini") AndAlso Not f.EndsWith(".log") Then File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
         Next
         File.WriteAllText(Path.Combine(dir, "SuClient.ini"), Ini & iniMore)
         Return dir
