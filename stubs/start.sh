@@ -19,9 +19,10 @@ cp -r "$here/../src/bin/Debug/." "$run/"
 [ -f "$run/SuClient.ini" ] || cp "$here/../src/SuClient.ini" "$run/"
 sed -i 's|<value>203.0.113.10</value>|<value>127.0.0.1</value>|' "$run/velleVik.exe.config"
 cp "$here/pelnodexVersionConversion/bin/Debug/pelnodexVersionConversion.dll" "$web/"
-if ! (exec 3<> /dev/tcp/127.0.0.1/8089) 2> /dev/null; then
+listening() { (exec 3<> /dev/tcp/127.0.0.1/8089) 2> /dev/null; }
+if ! listening; then
   mono "$here/HttpStub/bin/Debug/HttpStub.exe" 8089 "$web" > "$web.log" 2>&1 &
-  sleep 1
+  for _ in $(seq 50); do listening && break; sleep 0.2; done
 fi
 cd "$run"
 MONO_IOMAP=all http_proxy=http://127.0.0.1:8089 exec mono velleVik.exe "$@"

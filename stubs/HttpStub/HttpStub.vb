@@ -24,6 +24,7 @@ Module HttpStub
     Private Sub Serve(stream As NetworkStream, folder As String)
         Dim reader As New StreamReader(stream, Encoding.ASCII)
         Dim request As String = reader.ReadLine()
+        If request Is Nothing Then Return
         Do While reader.ReadLine() <> ""
         Loop
         ' "GET http://host/a/b/file HTTP/1.1" through a proxy, "GET /a/b/file HTTP/1.1" without.
