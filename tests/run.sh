@@ -5,7 +5,7 @@ set -eu
 cd "$(dirname "$0")/.."
 bash stubs/build.sh
 dotnet build tests/velleVik.Tests/velleVik.Tests.vbproj -v q -nologo -clp:ErrorsOnly
-cp src/bin/Debug/libkernel32ini.so tests/velleVik.Tests/bin/Debug/
+cp src/bin/Debug/libkernel32ini.so src/bin/Debug/System.Management.dll tests/velleVik.Tests/bin/Debug/
 bash stubs/db.sh start
 web=$(mktemp -d)
 cp stubs/pelnodexVersionConversion/bin/Debug/pelnodexVersionConversion.dll "$web/"

@@ -60,11 +60,17 @@ Module UpdateTests
         Check(Vend("SELECT COUNT(*) FROM proupdate") = "3" AndAlso Started(dir) <> "", "from V00010001")
     End Sub
 
-    Public Sub TestC3UpdatesWithoutQuestion()
-        Dim dir = NewRun()
+    Public Sub TestC3UpdatesWithoutQuestionClosingSameFolderPrograms()
+        Dim dir = NewRun(), other = NewRun()
+        Dim running = {dir, other}.Select(Function(d)
+                                              File.Copy("/bin/sleep", Path.Combine(d, "pelnodexMain"))
+                                              Return Process.Start(Path.Combine(d, "pelnodexMain"), "300")
+                                          End Function).ToArray()
         Dim log = App(dir, "C3")
         Check(Not log.Contains("msg") AndAlso File.Exists(Path.Combine(dir, "Report", "Report.txt")), log)
         Check(Started(dir) = "pelnodexMain.exe " & vbLf, "main program")
+        Check(running(0).HasExited AndAlso Not running(1).HasExited, "closed in its folder only")
+        running(1).Kill()
     End Sub
 
     Public Sub TestServiceCheckRefuses()
