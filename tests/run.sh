@@ -7,6 +7,7 @@ bash stubs/build.sh
 dotnet build tests/velleVik.Tests/velleVik.Tests.vbproj -v q -nologo -clp:ErrorsOnly
 cp src/bin/Debug/libkernel32ini.so src/bin/Debug/System.Management.dll tests/velleVik.Tests/bin/Debug/
 bash stubs/db.sh start
+rm -rf "${TMPDIR:-/tmp}/vvt"
 web=$(mktemp -d)
 cp stubs/pelnodexVersionConversion/bin/Debug/pelnodexVersionConversion.dll "$web/"
 mono stubs/HttpStub/bin/Debug/HttpStub.exe 8088 "$web" > "$web/log" 2>&1 &
