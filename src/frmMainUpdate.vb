@@ -80,25 +80,26 @@ Public Class frmMainUpdate
     End Sub
     Private Sub HTTP_FILE_DOWNLOAD(ByRef Version As String, ByRef DownLoaded As Boolean)
 
-        Dim wc As New WebClient With {
-            .Encoding = Encoding.GetEncoding(949)
-        }
         Dim xmlText As String = ""
         Dim retry As Integer = 0
 
-        Do
-            Try
-                retry += 1
-                xmlText = wc.DownloadString("http://update.example/EMR/eClickUpdate/update.xml")
-                Exit Do
-            Catch ex As Exception
-                Thread.Sleep(200)
-                If retry > 5 Then
-                    MsgBox("업데이트 정보를 읽는데 실패하였습니다.")
-                    Exit Sub
-                End If
-            End Try
-        Loop
+        Using wc As New WebClient With {
+            .Encoding = Encoding.GetEncoding(949)
+        }
+            Do
+                Try
+                    retry += 1
+                    xmlText = wc.DownloadString("http://update.example/EMR/eClickUpdate/update.xml")
+                    Exit Do
+                Catch ex As Exception
+                    Thread.Sleep(200)
+                    If retry > 5 Then
+                        MsgBox("업데이트 정보를 읽는데 실패하였습니다.")
+                        Exit Sub
+                    End If
+                End Try
+            Loop
+        End Using
 
         '-- 데이터테이블의 ReadXMl 은 Schema 가 첨부되어 break하여 작은화면에서 읽어들임.
         Dim dt As New DataTable
@@ -294,6 +295,7 @@ Public Class frmMainUpdate
 
             If nowServerVersion <> v Then
                 ''-- 파일체크
+                nowServerVersion = v
             Else
                 Exit Do
             End If
@@ -325,7 +327,7 @@ Public Class frmMainUpdate
             Select Case setR.Arg?.ToUpper
                 Case "TABLETPC_WPF"
                     exFile = "pelnodexTabletPc.exe"
-                Case "TABLET_PC"
+                Case "TABLETPC"
                     exFile = "pelnodexMain.exe"
                     exArg = setR.Arg
                 Case Else
@@ -344,7 +346,7 @@ Public Class frmMainUpdate
         Select Case setR.Arg?.ToUpper
             Case "TABLETPC_WPF"
                 exeName = "pelnodexTabletPc.exe"
-            Case "TABLET_PC"
+            Case "TABLETPC"
                 exeName = "pelnodexMain.exe"
                 Arg = setR.Arg
             Case Else
@@ -472,7 +474,7 @@ Public Class frmMainUpdate
                 Dim lFile As String = Application.StartupPath & eF.Path & "\" & eF.FileName
                 Dim dow As Boolean = False
 
-                Dim pathM As String = String.Format("{0}:\eClick\bin￦mainicon", Strings.Left(Application.StartupPath, 1))
+                Dim pathM As String = String.Format("{0}:\eClick\bin\mainicon", Strings.Left(Application.StartupPath, 1))
                 If Directory.Exists(pathM) = True Then
                     Directory.Delete(pathM, True)
                 End If

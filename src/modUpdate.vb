@@ -714,6 +714,7 @@ Exithpp:
                     Thread.Sleep(100)
                     Continue While
                 End If
+                Return False
             End Try
             Exit While
         End While
@@ -933,6 +934,7 @@ Exithpp:
         Dim ListCount As Integer = DicConv.Count
 
         Dim obj As Object = DllReflection("pelnodexVersionConversion.dll", "clsVersionConversion")
+        If obj Is Nothing Then Exit Sub '-- 받지 못하면 변환은 다음 업데이트로 남긴다.
 
         For Each k As String In DicConv.Keys
             Dim vl_version As String = k

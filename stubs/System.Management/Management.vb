@@ -9,6 +9,7 @@ Imports System.Text.RegularExpressions
 Namespace System.Management
 
     Public Class ManagementObjectSearcher
+        Implements IDisposable
         Private ReadOnly query As String
 
         Public Sub New(queryString As String)
@@ -16,8 +17,8 @@ Namespace System.Management
         End Sub
 
         ''' <summary>The processes that "SELECT ... FROM Win32_Process WHERE ProcessId = N" asks for.</summary>
-        Public Function [Get]() As List(Of ManagementObject)
-            Dim result As New List(Of ManagementObject)
+        Public Function [Get]() As ManagementObjectCollection
+            Dim result As New ManagementObjectCollection
             Dim m As Match = Regex.Match(query, "FROM\s+Win32_Process\s+WHERE\s+ProcessId\s*=\s*(\d+)", RegexOptions.IgnoreCase)
             If Not m.Success Then Throw New NotSupportedException(query)
             Dim proc As String = "/proc/" & m.Groups(1).Value
@@ -41,6 +42,18 @@ Namespace System.Management
             Dim length As Integer = readlink(link, buffer, buffer.Length)
             Return If(length > 0, Encoding.UTF8.GetString(buffer, 0, length), "")
         End Function
+
+        ''' <summary>Holds nothing to release: /proc is read at each Get.</summary>
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class ManagementObjectCollection
+        Inherits List(Of ManagementObject)
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class ManagementObject

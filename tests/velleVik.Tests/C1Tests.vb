@@ -12,6 +12,9 @@ Module C1Tests
         Check(Vend("SELECT COUNT(*) FROM proupdate WHERE p_yoyangkiho = '12345678'") = "3", "proupdate")
         Check(Directory.GetFiles(Path.Combine(dir, "DeletedFiles")).Length = 0 AndAlso Not File.Exists(Path.Combine(dir, "notice.txt")), "folder")
         Check(App(dir, "C1") = "end" & vbLf AndAlso File.ReadAllText(Path.Combine(dir, "conversions.log")) = "conversion 2.15" & vbLf, "again")
+        Hosp("UPDATE versionlist SET vl_etc1 = ''") ' the library can't be downloaded: the conversion waits, the rest is done
+        Check(App(dir, "C1", "http_proxy=http://127.0.0.1:1") = "end" & vbLf, "no library")
+        Check(Hosp("SELECT COUNT(*) FROM versionlist WHERE vl_etc1 = '1'") = "0" AndAlso Directory.GetFiles(Path.Combine(dir, "DeletedFiles")).Length = 0, "no library: done")
     End Sub
 
     Public Sub TestConversionsHandedOn()

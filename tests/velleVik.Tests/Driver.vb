@@ -1,7 +1,8 @@
 ' Child mode of the test program: runs the updater's own Sub Main. A timer logs each message box to
 ' driver.log and answers it (VV_ANSWER: Yes, the default, or No; OK otherwise); once the window is
 ' shown it logs its state, may drag it by its title (VV_DRAG), set the version box (VV_VERSION),
-' press a button (VV_CLICK) and then close it (VV_CLOSE).
+' run SQL on the vendor DB once the update has read its version (VV_MEANWHILE), press a button
+' (VV_CLICK) and then close it (VV_CLOSE).
 Imports System.Reflection
 
 Module Driver
@@ -48,6 +49,7 @@ Module Driver
             Log($"moved {m.Left - x} {m.Top - y}")
         End If
         If Env("VV_VERSION") <> "" Then m.txtVersion.Text = Env("VV_VERSION")
+        If Env("VV_MEANWHILE") <> "" Then AddHandler m.lblDown.TextChanged, Sub() If m.lblDown.Text = "병원서버 파일체크" Then MySqlHelper.ExecuteNonQuery(VendDb, Env("VV_MEANWHILE"))
         If Env("VV_CLICK") <> "" Then
             CType(m.GetType().GetProperty(Env("VV_CLICK"), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m), Button).PerformClick()
         End If

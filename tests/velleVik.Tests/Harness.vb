@@ -57,7 +57,7 @@ Module Harness
         Dim si As New ProcessStartInfo("mono", "velleVik.Tests.exe " & arg) With {.UseShellExecute = False, .WorkingDirectory = dir}
         si.EnvironmentVariables("VV_CHILD") = "1"
         For Each kv In env
-            si.EnvironmentVariables(kv.Split("="c)(0)) = kv.Split("="c)(1)
+            si.EnvironmentVariables(kv.Split("="c)(0)) = kv.Substring(kv.IndexOf("="c) + 1)
         Next
         Dim log = Path.Combine(dir, "driver.log")
         File.Delete(log)

@@ -21,6 +21,12 @@ Module UpdateTests
         log = App(dir2, "", "VV_VERSION=V00021600", "VV_CLICK=btnVersionUpdate")
         Check(log.Contains("msg 최신버전입니다."), log)
         Check(File.Exists(Path.Combine(dir2, "notice.txt")) AndAlso File.Exists(Path.Combine(dir2, "Report", "Report.txt")), "from the hospital DB")
+
+        Dim dir3 = NewRun() ' a version published while the update runs is taken too
+        log = App(dir3, "", "VV_VERSION=V00021600", "VV_CLICK=btnVersionUpdate", "VV_MEANWHILE=INSERT INTO versionlist (vl_gubun, vl_version) VALUES ('001', 'V00021700'); " &
+                  "INSERT INTO eclickfiles SELECT 'late.txt', '', 'V00021700', ef_fileversion, ef_lastwritetime, ef_file, ef_byte, '', '', '', '', '' FROM eclickfiles WHERE ef_filename = 'notice.txt'")
+        Check(log.Contains("msg 완료되었습니다.") AndAlso File.Exists(Path.Combine(dir3, "late.txt")), log)
+        Check(File.ReadAllText(Path.Combine(dir3, "SuClient.ini")).Contains("150=V00021700"), "INI 150 of the late version")
     End Sub
 
     Public Sub TestReinstallButtonTakesEveryFileAgain()
@@ -51,6 +57,9 @@ Module UpdateTests
         log = App(dir, "TABLETPC_WPF")
         Check(log.Contains("업데이트하시겠습니까?"), log)
         Check(Started(dir) = "pelnodexTabletPc.exe " & vbLf, "tablet program")
+        dir = NewRun()
+        App(dir, "TABLETPC")
+        Check(Started(dir) = "pelnodexMain.exe TABLETPC" & vbLf, "main program with its tablet argument")
     End Sub
 
     Public Sub TestAllAsksThenReinstalls()
@@ -89,5 +98,7 @@ Module UpdateTests
         Check(again.Count = 1 AndAlso again(0).FileName = "notice.txt", "changed file")
         Check(Hosp("SELECT GROUP_CONCAT(ef_path) FROM eclickfiles WHERE ef_filename = 'Report.txt'") = "\Report", "older version dropped")
         Check(Get_FileList(AllDown:=True).Count = 6, "all again")
+        Dim exe = Path.Combine(Bin, "velleVik.exe")
+        Check(Not FileSetup(False, Path.Combine(exe, "x.exe"), exe), "a copy that keeps failing")
     End Sub
 End Module
