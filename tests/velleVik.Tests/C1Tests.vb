@@ -1,4 +1,4 @@
-' The C1 start (job 8) and the rules of its version conversions.
+' The C1 start and the rules of its version conversions.
 Module C1Tests
     Public Sub TestC1BringsHospitalUpToDateOnce()
         Dim dir = NewRun()

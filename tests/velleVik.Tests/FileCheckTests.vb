@@ -1,4 +1,4 @@
-' The file check (jobs 4 and 12), and the conversion and install buttons (jobs 5 and 6).
+' The file check, and the conversion and install buttons.
 Module FileCheckTests
     Private Sub HospitalHoldsFiles()
         Connect()

@@ -1,4 +1,4 @@
-' The hospital test update and the test tables (jobs 13 and 14).
+' The hospital test update and the test tables.
 Module HpTestTests
     Public Sub TestHospitalTestUpdate()
         Vend("UPDATE cs SET cs_testupdate = '1'")

@@ -1,4 +1,4 @@
-' The start (jobs 1 and 7): Sub Main, the INI and setup reads it rests on.
+' The start: Sub Main, the INI and setup reads it rests on.
 Imports System.Reflection
 
 Module StartTests

@@ -1,4 +1,4 @@
-' The update jobs (2, 3, 9, 10, 11, 16): the buttons and the starts that update, and the rules of
+' The update: the buttons and the starts that update, and the rules of
 ' Get_FileList and FileCopy that they rest on.
 Module UpdateTests
     Public Sub TestUpdateButtonBringsNewFilesThenHospitalFiles()
