@@ -1,11 +1,8 @@
-Imports Microsoft.Win32
 Imports System.IO
 Imports System.Net
 Imports System.Threading
-Imports System.IO.Compression
 Imports System.Text
 Imports MySql.Data.MySqlClient
-Imports System.Management
 
 
 Public Class frmMainUpdate
@@ -290,7 +287,6 @@ Public Class frmMainUpdate
             Bar1.Value = 100
             Bar1.Refresh()
 
-            Dim mMax = vList.Max
             Dim v = GetLatestVersionByServer(setR.TestUpdate)
 
             If nowServerVersion <> v Then

@@ -2,11 +2,9 @@ Option Strict Off
 Option Explicit On
 
 Imports MySql.Data.MySqlClient
-Imports MySql.Data
 Imports System.Text
 Imports System.IO
 Imports System.Reflection
-Imports System.ComponentModel
 Imports System.Threading
 Imports System.Windows.Forms
 Imports System.Data.Odbc
@@ -440,7 +438,6 @@ Exithpp:
 
     Public Sub byteToBlobField(ByVal tCon As MySqlConnection, ByVal Sql As String, ByVal Buffer As Byte(), Optional ByVal DBName As String = "cpm")
         Dim cmd As MySqlCommand = New MySqlCommand
-        Dim paramFile As MySqlParameter = New MySqlParameter
         cmd.Parameters.Add("?", MySqlDbType.Binary).Value = Buffer
         If tCon.Database <> DBName Then tCon.ChangeDatabase(DBName)
         cmd.Connection = tCon
@@ -481,7 +478,6 @@ Exithpp:
     End Sub
 
     Private Sub LocalListChk(ByVal efR As eclickfilesRecord)
-        Dim List As New List(Of eclickfilesRecord)
         Dim sSql As String
         Dim Dt As DataTable
         Dim R As DataRow
@@ -737,10 +733,6 @@ Exithpp:
     End Sub
 
     Friend Function ProgramKill() As Boolean
-        Dim List As New List(Of String)
-        Dim dt As DataTable
-        Dim sSql As String
-
         Try
             KillProcesses("CLICKTALK")
         Catch ex As Exception
@@ -1062,7 +1054,6 @@ SELECT computer_name, computer_uname FROM computer "
     End Sub
 
     Friend Function DllReflection(ByVal Dll_NM As String, ByVal Cls_NM As String) As Object
-        Dim FuncName As String = ""
         Dim idx As Integer = 0
         Dim fullPath As String
 
@@ -1240,7 +1231,6 @@ SELECT computer_name, computer_uname FROM computer "
     End Sub
 
     Public Sub DecompressFile_FromByte(ByVal Buf As Byte(), ByVal destinationFile As String)
-        Dim OutputStream As New System.IO.MemoryStream(Buf)
         Try
             GZipUtils.DecompressBytesToFile(Buf, destinationFile)
         Catch ex As Exception
