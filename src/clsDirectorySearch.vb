@@ -9,7 +9,7 @@ Public Class clsDirectorySearch
     ''' readable, or the query fails.
     ''' </summary>
     Function SearchDir(processID As Long) As String
-        Dim strExecutablePath As String = ""
+        Dim executableDirectory As String = ""
 
         ' Using WMI to query the process details
         Dim query As String = $"SELECT ExecutablePath FROM Win32_Process WHERE ProcessId = {processID} "
@@ -23,7 +23,7 @@ Public Class clsDirectorySearch
                         Dim executablePath As String = managementObject("ExecutablePath")?.ToString()
                         If Not String.IsNullOrEmpty(executablePath) Then
                             ' Extract and return the directory (without the .exe file name)
-                            strExecutablePath = System.IO.Path.GetDirectoryName(executablePath)
+                            executableDirectory = System.IO.Path.GetDirectoryName(executablePath)
 
                             Exit For ' Exit the loop once a valid path is found
                         End If
@@ -34,6 +34,6 @@ Public Class clsDirectorySearch
             End Try
         End Using
         ' Errors are swallowed, so callers must treat an empty string as not found.
-        Return strExecutablePath
+        Return executableDirectory
     End Function
 End Class

@@ -226,10 +226,10 @@ Public Class frmMainUpdate
         Call Clear_Directory(setR.UpdatePath)
 
         Dim DWLoaded As Boolean = False '-- 해당 변수는.. 다운로드된후 필략숨김으로 전체가 다운로드 됬을시.. 최종체크
-        Dim clsvrtest As Boolean = False
+        Dim allDown As Boolean = False
 
         If tVersion = "V00010001" Then '-- 매개변수가 최초 프로그램 설치시!!
-            clsvrtest = True
+            allDown = True
         End If
 
 #Region "--CPM테스트서버--"
@@ -250,7 +250,7 @@ Public Class frmMainUpdate
 
         Do
             vList = New List(Of String)
-            Dim sList As List(Of eclickfilesRecord) = Get_FileList(vList, Bar1, clsvrtest)
+            Dim sList As List(Of eclickfilesRecord) = Get_FileList(vList, Bar1, allDown)
 
             Dim cnt = sList.Count
             If cnt > 0 Then
@@ -259,19 +259,19 @@ Public Class frmMainUpdate
                 Application.DoEvents()
 
                 For i As Integer = 0 To sList.Count - 1
-                    Dim rtCnt As Boolean = False '-- download실패시 1회 더 시도.
+                    Dim retried As Boolean = False '-- download실패시 1회 더 시도.
                     Do
                         Dim sF As New eclickfilesRecord
                         sF = sList(i)
                         Dim File As String = setR.UpdatePath & "\" & sF.FileName
                         eClickFilesDownLoad(sF, True)
 
-                        If Not rtCnt AndAlso IO.File.Exists(File) Then
+                        If Not retried AndAlso IO.File.Exists(File) Then
                             If Not (IO.File.ReadAllBytes(File).Length <> sF.fByte Or
                             Format(System.IO.File.GetLastWriteTime(File), "yyyy-MM-dd HH:mm:ss") <> Format(sF.LastWriteTime, "yyyy-MM-dd HH:mm:ss")) Then
                                 Exit Do
                             End If
-                            rtCnt = True
+                            retried = True
                         Else
                             Exit Do
                         End If
@@ -404,7 +404,7 @@ Public Class frmMainUpdate
         Me.Close()
     End Sub
 
-    Private Sub btnUpdate_Click(sender As Object, e As EventArgs) Handles btnALLUpdate.Click
+    Private Sub btnALLUpdate_Click(sender As Object, e As EventArgs) Handles btnALLUpdate.Click
         UpdateBeforeChk("Reinstall")
     End Sub
 

@@ -26,7 +26,7 @@ Module modUpdate
         Dim YoyangNo As String
         Dim Sangho As String
         Dim ServerVersion As String
-        Dim GongjiComPuter As String
+        Dim GongjiComputer As String
         Dim Arg As String
         Dim TestUpdate As Boolean
         Dim UpdatePath As String
@@ -302,7 +302,7 @@ Exithpp:
             .YoyangNo = ServerSetupRead("01", "001")
             .Sangho = ServerSetupRead("01", "005")
             .ServerVersion = ServerSetupRead("00", "098")
-            .GongjiComPuter = ServerSetupRead("00", "125")
+            .GongjiComputer = ServerSetupRead("00", "125")
             setR.ServerIp = ServerSetupRead("00", "083")
             setR.myUID = ServerSetupRead("00", "085")
             setR.ServerPassword = ServerSetupRead("00", "086")
@@ -392,7 +392,7 @@ Exithpp:
         Dim Cmd As New MySqlCommand With {
             .CommandTimeout = 300
         }
-        Dim Ds As New DataTable
+        Dim Dt As New DataTable
 
         Cmd.Connection = tCon
 
@@ -403,9 +403,9 @@ Exithpp:
         Cmd.CommandText = SQuery
         Da.SelectCommand = Cmd
 
-        Da.Fill(Ds)
+        Da.Fill(Dt)
 
-        Return Ds
+        Return Dt
 
     End Function
 
@@ -666,15 +666,15 @@ Exithpp:
     End Function
 
     Friend Function GotoDeletedFiles(ByVal FilePath As String) As Boolean
-        Dim D_FiLE As String
+        Dim DeletedFile As String
 
         Try
             If File.Exists(FilePath) Then
                 Dim sp As String() = Split(FilePath, "\")
                 Dim FN = sp(UBound(sp))
 
-                D_FiLE = setR.DeletePath & "\" & FN & Format(DateTime.Now, "yyyyMMddHHmmssfff")
-                IO.File.Move(FilePath, D_FiLE)
+                DeletedFile = setR.DeletePath & "\" & FN & Format(DateTime.Now, "yyyyMMddHHmmssfff")
+                IO.File.Move(FilePath, DeletedFile)
             End If
         Catch ex As Exception
             Return False
@@ -764,21 +764,21 @@ Exithpp:
     Friend Function GetList_Version(ByVal Server As Boolean, ByVal Ver As String)
         Dim List As New List(Of String)
         Dim sSql As String, dt As DataTable
-        Dim tbName As String
+        Dim dbName As String
         Dim Base As MySqlConnection
 
         If Server Then
             Base = ServerConnection
-            tbName = "cpm"
+            dbName = "cpm"
         Else
             Base = MainConnection
-            tbName = setR.DbDir
+            dbName = setR.DbDir
         End If
 
         sSql = String.Format(" SELECT vl_gubun, vl_version, vl_conversion, vl_convfile, vl_subject, vl_note, vl_etc2 FROM {0} 
              WHERE vl_gubun = '001' AND vl_version > '{1}' ORDER BY vl_version ", setR.VersionTable, SqlEscape(Ver))
 
-        dt = My_SELECT(Base, sSql, tbName)
+        dt = My_SELECT(Base, sSql, dbName)
 
         If dt.Rows.Count > 0 Then
             For Each R As DataRow In dt.Rows
@@ -791,9 +791,9 @@ Exithpp:
                 If Not R.IsNull("vl_convfile") Then
                     vl_convfile = R("vl_convfile")
                 End If
-                Dim vlChk1 As Boolean = False
-                Dim vlChk2 As Boolean = Verlist_Check(vl_gubun, vl_version, vlChk1)
-                If Server AndAlso Not vlChk2 Then
+                Dim alreadyConv As Boolean = False
+                Dim vlExists As Boolean = Verlist_Check(vl_gubun, vl_version, alreadyConv)
+                If Server AndAlso Not vlExists Then
                     sSql = String.Format("
                     REPLACE {0} SET
                       vl_gubun = '{1}'
@@ -900,14 +900,14 @@ Exithpp:
     Friend Sub VersionConversion(ByVal DicConv As Dictionary(Of String, String), Optional ByVal Bar3 As DevComponents.DotNetBar.Controls.ProgressBarX = Nothing)
         If DicConv.Count = 0 Then Exit Sub
 
-        Dim DownFileExts As Integer = 0
+        Dim DownTries As Integer = 0
         Dim DownFileExName As String = Application.StartupPath & "\pelnodexVersionConversion.dll"
         Dim convSettings As New My.MySettings
         Dim CurrentTime As Date = Now
 
         While True
             Try
-                DownFileExts += 1
+                DownTries += 1
                 If File.Exists(DownFileExName) Then
                     GotoDeletedFiles(DownFileExName)
                 End If
@@ -915,7 +915,7 @@ Exithpp:
                 My.Computer.Network.DownloadFile("http://updates.example/EMR/eClickUpdate/pelnodexVersionConversion.dll", DownFileExName)
             Catch ex As Exception
                 Thread.Sleep(200)
-                If DownFileExts <= 5 Then
+                If DownTries <= 5 Then
                     Continue While
                 End If
             End Try
@@ -1172,18 +1172,18 @@ SELECT computer_name, computer_uname FROM computer "
         Dim Cmd As New OdbcCommand With {
             .CommandTimeout = 300
         }
-        Dim Ds As New DataTable
+        Dim Dt As New DataTable
 
         Cmd.Connection = tCon
         Cmd.CommandText = SQuery
         Da.SelectCommand = Cmd
 
-        Da.Fill(Ds)
+        Da.Fill(Dt)
 
         Da.Dispose()
         Cmd.Dispose() : Cmd = Nothing
 
-        Return Ds
+        Return Dt
     End Function
 
     Private Sub Checking_eclickfiles()
