@@ -242,10 +242,6 @@ Public Class frmMainUpdate
         lblDown.Refresh()
         Application.DoEvents()
 
-        lblDown.Text = "병원서버 파일체크"
-        lblDown.Refresh()
-        Application.DoEvents()
-
         Dim vList As List(Of String)
 
         Do
@@ -261,8 +257,7 @@ Public Class frmMainUpdate
                 For i As Integer = 0 To sList.Count - 1
                     Dim retried As Boolean = False '-- download실패시 1회 더 시도.
                     Do
-                        Dim sF As New eclickfilesRecord
-                        sF = sList(i)
+                        Dim sF As eclickfilesRecord = sList(i)
                         Dim File As String = setR.UpdatePath & "\" & sF.FileName
                         eClickFilesDownLoad(sF, True)
 
@@ -465,8 +460,7 @@ Public Class frmMainUpdate
         If eList.Count > 0 Then
             rtVal = 2
             For i As Integer = 0 To cnt - 1
-                Dim eF As New eclickfilesRecord
-                eF = eList(i)
+                Dim eF As eclickfilesRecord = eList(i)
                 Dim lFile As String = Application.StartupPath & eF.Path & "\" & eF.FileName
                 Dim dow As Boolean = False
 

@@ -79,8 +79,8 @@ Module modUpdate
         sSql = String.Format("
 SELECT DATA_TYPE, CHARACTER_MAXIMUM_LENGTH FROM INFORMATION_SCHEMA.COLUMNS 
 WHERE TABLE_SCHEMA = '{0}' AND TABLE_NAME = '{1}' AND COLUMN_NAME = '{2}'
-AND DATA_TYPE = 'varchar' AND CHARACTER_MAXIMUM_LENGTH = 70",
-                               databaseName, tableName, columnName)
+AND DATA_TYPE = 'varchar' AND CHARACTER_MAXIMUM_LENGTH = {3}",
+                               databaseName, tableName, columnName, charLength)
 
         Using dt As DataTable = My_SELECT(MainConnection, sSql, "mysql")
             result = dt.Rows.Count > 0
@@ -117,14 +117,12 @@ MODIFY COLUMN {1} VARCHAR({2}) Not NULL",
     Public Function CPMTestUpChk() As Boolean
         Dim sSql As String
         Dim D_Today As String = Now.ToString("yyyyMMdd")
-        Dim YoyangNo As String = setR.YoyangNo
-
 
         sSql = String.Format(" SELECT cs_testupdate FROM cs WHERE cs_gubun = '001'
 AND (cs_lymd >= '{0}' OR cs_lymd = '' )
 AND (cs_jungji >= '{1}' or cs_jungji = '')
 AND cs_etc15 <> '1'
-AND cs_code = '{2}' ", D_Today, D_Today, SqlEscape(YoyangNo))
+AND cs_code = '{2}' ", D_Today, D_Today, SqlEscape(setR.YoyangNo))
 
         Dim reDt As DataTable = My_SELECT(ServerConnection, sSql, "cpm")
         If reDt.Rows.Count <> 0 Then
@@ -286,7 +284,7 @@ Exithpp:
             .Port = clientSetupRead("0002", "106")
             If Trim(.Port) = "" Then .Port = "3106"
             .ClientVersion = clientSetupRead("0002", "150")
-            .Test = IIf(Left(clientSetupRead("0002", "148"), 1) = "Y", True, False)
+            .Test = Left(clientSetupRead("0002", "148"), 1) = "Y"
             If .Test Then
                 .FileTable = "eclickfiles_test"
                 .VersionTable = "versionlist_test"
@@ -303,9 +301,9 @@ Exithpp:
             .Sangho = ServerSetupRead("01", "005")
             .ServerVersion = ServerSetupRead("00", "098")
             .GongjiComputer = ServerSetupRead("00", "125")
-            setR.ServerIp = ServerSetupRead("00", "083")
-            setR.myUID = ServerSetupRead("00", "085")
-            setR.ServerPassword = ServerSetupRead("00", "086")
+            .ServerIp = ServerSetupRead("00", "083")
+            .myUID = ServerSetupRead("00", "085")
+            .ServerPassword = ServerSetupRead("00", "086")
         End With
     End Sub
 
